@@ -7,9 +7,9 @@ Imports System.Drawing.Drawing2D
 Friend Class GraphicsTools
 
     ''' <summary>
-    ''' Each corner is an arc in a (radius+1)-square box, while edges start radius away from the
-    ''' corner. The path joins consecutive segments with straight lines, bridging that gap. Example:
-    ''' radius 4 puts the top-left arc in a 5x5 box at (l, t) and starts the top edge at l+4.
+    ''' Each corner is an arc in a (2 * radius)-square box, which ends where the edge, started radius
+    ''' away from the corner, begins. Example: radius 4 puts the top-left arc in an 8x8 box at (l, t)
+    ''' and starts the top edge at l+4.
     ''' </summary>
     Public Shared Function CreateRoundRectangle(ByVal rectangle As Rectangle, ByVal radius As Integer) As GraphicsPath
         Dim path As GraphicsPath = New GraphicsPath
@@ -17,7 +17,7 @@ Friend Class GraphicsTools
         Dim t As Integer = rectangle.Top
         Dim w As Integer = rectangle.Width
         Dim h As Integer = rectangle.Height
-        Dim d As Integer = radius + 1
+        Dim d As Integer = radius * 2
 
         ' Start angles 180, 270, 0 and 90 trace top-left, top-right, bottom-right, bottom-left,
         ' clockwise on screen.
@@ -44,7 +44,7 @@ Friend Class GraphicsTools
         Dim t As Integer = rectangle.Top
         Dim w As Integer = rectangle.Width
         Dim h As Integer = rectangle.Height
-        Dim d As Integer = radius + 1
+        Dim d As Integer = radius * 2
 
         path.AddArc(l, t, d, d, 180, 90)
         path.AddLine(l + radius, t, l + (w - radius), t)
@@ -63,7 +63,7 @@ Friend Class GraphicsTools
         Dim t As Integer = rectangle.Top
         Dim w As Integer = rectangle.Width
         Dim h As Integer = rectangle.Height
-        Dim d As Integer = radius + 1
+        Dim d As Integer = radius * 2
 
         path.AddLine(l + radius, t, l + (w - radius), t)
         path.AddLine(l + w, t + radius, l + w, t + (h - radius))
