@@ -34,8 +34,6 @@ Friend Module Wmi
                 Select Case OSArchitecture
                     Case Runtime.InteropServices.Architecture.X64
                         Return "x64-based PC"
-                    Case Runtime.InteropServices.Architecture.X86
-                        Return "X86-based PC"
                     Case Else
                         Return OSArchitecture.ToString.ToUpper & "-based PC"
                 End Select
