@@ -65,8 +65,8 @@ Friend Class GraphicsTools
         Dim h As Integer = rectangle.Height
         Dim d As Integer = radius * 2
 
-        path.AddLine(l + radius, t, l + (w - radius), t)
-        path.AddLine(l + w, t + radius, l + w, t + (h - radius))
+        path.AddLine(l, t, l + w, t)
+        path.AddLine(l + w, t, l + w, t + (h - radius))
         path.AddArc(l + (w - d), t + (h - d), d, d, 0, 90)
         path.AddLine(l + (w - radius), t + h, l + radius, t + h)
         path.AddArc(l, t + (h - d), d, d, 90, 90)

@@ -31,7 +31,7 @@ Public Class MicrosoftDigitalSign
             Loop
 
             currentProc.WaitForExit()
-            Dim verified As Boolean = currentProc.ExitCode = 0 AndAlso signerName IsNot Nothing AndAlso signerName.ToLower.Contains("microsoft")
+            Dim verified As Boolean = currentProc.ExitCode = 0 AndAlso Array.IndexOf({"Microsoft Corporation", "Microsoft Windows", "Microsoft Windows Publisher"}, signerName) >= 0
 
             Call currentProcStreamReader.Close()
             Call currentProc.Close()

@@ -30,13 +30,13 @@ Public Class MyClsAccessXML
             ' in the file.
             XMLDoc.XmlResolver = Nothing
             XMLDoc.Load(XMLPath)
-            Dim mNodeList As XmlNodeList = XMLDoc.DocumentElement.ChildNodes
+            Dim mNodeList As XmlNodeList = XMLDoc.DocumentElement.SelectNodes("*")
             For Each mXmlElement As XmlElement In mNodeList    'Application节点
                 ' The Try is per first-level node, so a child lacking an attribute drops the rest
                 ' of that node while later nodes are still read.
                 Try
                     If mXmlElement.Name.ToLower() = XMLNodeName.ToLower Then
-                        Dim SubNodes As XmlNodeList = mXmlElement.ChildNodes
+                        Dim SubNodes As XmlNodeList = mXmlElement.SelectNodes("*")
                         If SubNodes.Count > 0 Then
                             For Each SubXmlElement As XmlElement In SubNodes
                                 DTSetting(0) = SubXmlElement.Attributes("key").Value
@@ -67,11 +67,11 @@ Public Class MyClsAccessXML
             Dim XMLDoc As XmlDocument = New XmlDocument()
             XMLDoc.XmlResolver = Nothing
             XMLDoc.Load(XMLPath)
-            Dim mNodeList As XmlNodeList = XMLDoc.DocumentElement.ChildNodes
+            Dim mNodeList As XmlNodeList = XMLDoc.DocumentElement.SelectNodes("*")
             For Each mXmlElement As XmlElement In mNodeList    'Application节点
                 Try
                     If mXmlElement.Name.ToLower() = XMLNodeName.ToLower Then
-                        Dim SubNodes As XmlNodeList = mXmlElement.ChildNodes
+                        Dim SubNodes As XmlNodeList = mXmlElement.SelectNodes("*")
                         If SubNodes.Count > 0 Then
                             For Each SubXmlElement As XmlElement In SubNodes
                                 DTSetting(0) = SubXmlElement.Attributes("key").Value
@@ -104,11 +104,11 @@ Public Class MyClsAccessXML
             Dim XMLDoc As XmlDocument = New XmlDocument()
             XMLDoc.XmlResolver = Nothing
             XMLDoc.Load(XMLPath)
-            Dim mNodeList As XmlNodeList = XMLDoc.DocumentElement.ChildNodes
+            Dim mNodeList As XmlNodeList = XMLDoc.DocumentElement.SelectNodes("*")
             For Each mXmlElement As XmlElement In mNodeList    'Application节点
                 Try
                     If mXmlElement.Name.ToLower() = XMLNodeName.ToLower Then
-                        Dim SubNodes As XmlNodeList = mXmlElement.ChildNodes
+                        Dim SubNodes As XmlNodeList = mXmlElement.SelectNodes("*")
                         If SubNodes.Count > 0 Then
                             For Each SubXmlElement As XmlElement In SubNodes
                                 DTSetting(0) = SubXmlElement.Attributes("key").Value

@@ -52,7 +52,7 @@ Public Class SoftwareInfo
             ' GetExecutingAssembly gives this library's version, not that of the program hosting
             ' it.
             Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            Dim VerNumS As String = "v" & Assembly.GetName.Version.ToString.Substring(0, 5)
+            Dim VerNumS As String = "v" & Assembly.GetName.Version.ToString(3)
             Return VerNumS
         End Get
     End Property

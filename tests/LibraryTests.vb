@@ -18,6 +18,7 @@ Public Class LibraryTests
         Environment.SetEnvironmentVariable("SIGNTOOL_CAFILE", Path.Combine(Data, "TestRoot.pem"))
         Try
             Assert.True(MicrosoftDigitalSign.FileDigitalSignVerified(Path.Combine(Data, "SignedByMicrosoft.dll")))
+            ' Its signer, "Microsoft Corporation Fans", only holds Microsoft's name.
             Assert.False(MicrosoftDigitalSign.FileDigitalSignVerified(Path.Combine(Data, "SignedByOther.dll")))
             Assert.False(MicrosoftDigitalSign.FileDigitalSignVerified(GetType(SoftwareInfo).Assembly.Location))
         Finally
@@ -38,6 +39,7 @@ Public Class LibraryTests
             Assert.True(Top.IsVisible(1, 48))
             Assert.True(Top.IsVisible(50, 25))
             Assert.False(Bottom.IsVisible(2, 48))
+            Assert.True(Bottom.IsVisible(1, 1))
             Assert.True(Bottom.IsVisible(50, 25))
         End Using
     End Sub

@@ -54,6 +54,8 @@ Public Class MyClsAccessXMLTests
         File.WriteAllText(XMLPath, "<c><a><add key=""1"" value1=""x""/><add key=""2""/><add key=""3"" value1=""z""/></a>" &
                                    "<A><add key=""4"" value1=""w""/></A></c>")
         Assert.Equal({"1|x", "4|w"}, Rows(MyClsAccessXML.XMLRead2(XMLPath, "a")))
+        File.WriteAllText(XMLPath, "<c><!-- root --><a><!-- node --><add key=""1"" value1=""x""/></a></c>")
+        Assert.Equal({"1|x"}, Rows(MyClsAccessXML.XMLRead2(XMLPath, "a")))
 
         File.WriteAllText(XMLPath, "not xml")
         Dim Unreadable = MyClsAccessXML.XMLRead3(XMLPath, "a")
