@@ -11,11 +11,10 @@ Public Class Detect_x86orx64
             Dim SystemInfo
             Machine = GetObject("WinMgmts:/root/cimv2")
             SystemInfo = Machine.ExecQuery("SELECT * From Win32_ComputerSystem")
-            For Each A In SystemInfo
-                Dim OS As String = A.SystemType
+            For Each Computer In SystemInfo
+                Dim SystemType As String = Computer.SystemType
 
-                Dim k As Boolean = InStr(OS.ToLower, "x86") > 0
-                If k = True Then
+                If InStr(SystemType.ToLower, "x86") > 0 Then
                     Return "x86"
                 Else
                     Return "x64"
