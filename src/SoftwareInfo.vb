@@ -52,33 +52,32 @@ Public Class SoftwareInfo
             ' GetExecutingAssembly gives this library's version, not that of the program hosting
             ' it.
             Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-            Dim VerNumS As String = "v" & Assembly.GetName.Version.ToString(3)
-            Return VerNumS
+            Return "v" & Assembly.GetName.Version.ToString(3)
         End Get
     End Property
 
     Public Shared ReadOnly Property MyCopyright() As String
         Get
-            Return My.Application.Info.Copyright.ToString()
+            Return My.Application.Info.Copyright
         End Get
     End Property
 
 
     Public Shared ReadOnly Property CompanyName() As String
         Get
-            Return My.Application.Info.CompanyName.ToString()
+            Return My.Application.Info.CompanyName
         End Get
     End Property
 
     Public Shared ReadOnly Property MyDescription() As String
         Get
-            Return My.Application.Info.Description.ToString()
+            Return My.Application.Info.Description
         End Get
     End Property
 
     Public Shared ReadOnly Property ProductName() As String
         Get
-            Return My.Application.Info.ProductName.ToString()
+            Return My.Application.Info.ProductName
         End Get
     End Property
 
