@@ -136,10 +136,10 @@ Public Shared Sub XMLWriteDataTable(ByVal XMLPath As String, ByVal XMLNodeName A
     Try
         ' Byte limits the table to 255 columns; more overflows into the Catch and leaves the file
         ' unchanged.
-        Dim DTColumn As Byte = CByte(DataTableName.Columns.Count)
+        Dim ColumnCount As Byte = CByte(DataTableName.Columns.Count)
         Dim xmldoc As XmlDocument
         Dim xmlelem As XmlElement
-        Dim xmlnode As XmlNode, xmlNodeAdd As XmlNode, xmlNodeNew As XmlNode
+        Dim xmlnode As XmlNode, xmlNodeNew As XmlNode
         xmldoc = New XmlDocument
         xmldoc.XmlResolver = Nothing
         xmldoc.Load(XMLPath)
@@ -154,17 +154,17 @@ Public Shared Sub XMLWriteDataTable(ByVal XMLPath As String, ByVal XMLNodeName A
         xmlNodeNew = xmldoc.CreateNode("element", XMLNodeName, "")
 
         xmlNodeNew.InnerText = ""
-        xmlNodeAdd = xmlnode.AppendChild(xmlNodeNew)
+        xmlnode.AppendChild(xmlNodeNew)
 
         For Each DR As DataRow In DataTableName.Rows
             xmlelem = xmldoc.CreateElement("add")
 
             xmlelem.SetAttribute("key", CStr(DR(0)))
-            For i As Byte = 1 To DTColumn - 1
+            For i As Byte = 1 To ColumnCount - 1
                 xmlelem.SetAttribute("value" & i, CStr(DR(i)))
             Next
 
-            xmlNodeAdd.AppendChild(xmlelem)
+            xmlNodeNew.AppendChild(xmlelem)
         Next
 
         ' Nothing reaches disk before this Save, so any earlier exception leaves the file as it
@@ -186,7 +186,7 @@ Public Shared Sub XMLWriteNode(ByVal XMLPath As String, ByVal XMLNodeName As Str
     Try
         Dim xmldoc As XmlDocument
         Dim xmlelem As XmlElement
-        Dim xmlnode As XmlNode, xmlNodeAdd As XmlNode, xmlNodeNew As XmlNode
+        Dim xmlnode As XmlNode, xmlNodeNew As XmlNode
         xmldoc = New XmlDocument
         xmldoc.XmlResolver = Nothing
         xmldoc.Load(XMLPath)
@@ -203,14 +203,14 @@ Public Shared Sub XMLWriteNode(ByVal XMLPath As String, ByVal XMLNodeName As Str
         xmlNodeNew = xmldoc.CreateNode("element", XMLNodeName, "")
 
         xmlNodeNew.InnerText = ""
-        xmlNodeAdd = xmlnode.AppendChild(xmlNodeNew)
+        xmlnode.AppendChild(xmlNodeNew)
 
         xmlelem = xmldoc.CreateElement("add")
 
         xmlelem.SetAttribute("key", Key)
         xmlelem.SetAttribute("value1", Value)
 
-        xmlNodeAdd.AppendChild(xmlelem)
+        xmlNodeNew.AppendChild(xmlelem)
 
 
         xmldoc.Save(XMLPath)
@@ -234,7 +234,7 @@ Public Shared Function ListViewToDataTable(ByVal ListViewName As ListView) As Da
 
     Dim DT As New DataTable
 
-    Dim i, MinusIndex, AddIndex As Byte
+    Dim i, LastValueIndex, LastSubItemIndex As Byte
     Dim LVItem As ListViewItem
     Dim DataTableColumns() As String
 
@@ -247,13 +247,13 @@ Public Shared Function ListViewToDataTable(ByVal ListViewName As ListView) As Da
     DT.Columns.Add("key", GetType(String))
     For i = 1 To ColumnCount - 1
         DT.Columns.Add("value" & i, GetType(String))
-        MinusIndex = i
+        LastValueIndex = i
     Next
 
     If ListViewIsCheckBoxes = True Then
-        ' MinusIndex is left at ColumnCount - 1, so this adds column number ColumnCount. With one
-        ' column it stays 0 and gives value1.
-        DT.Columns.Add("value" & (MinusIndex + 1), GetType(String))
+        ' LastValueIndex is left at ColumnCount - 1, so this adds column number ColumnCount. With
+        ' one column it stays 0 and gives value1.
+        DT.Columns.Add("value" & (LastValueIndex + 1), GetType(String))
     End If
 
 
@@ -262,13 +262,13 @@ Public Shared Function ListViewToDataTable(ByVal ListViewName As ListView) As Da
         For i = 1 To ColumnCount - 1
             ' Each item needs at least ColumnCount subitems, or this index throws.
             DataTableColumns(i) = LVItem.SubItems(i).Text
-            AddIndex = i
+            LastSubItemIndex = i
         Next
         If ListViewIsCheckBoxes = True Then
 
             ' Every slot is rewritten for each item, so no value carries over from the previous
             ' row.
-            DataTableColumns(AddIndex + 1) = CStr(LVItem.Checked)
+            DataTableColumns(LastSubItemIndex + 1) = CStr(LVItem.Checked)
 
         End If
 
